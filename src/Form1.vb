@@ -11,42 +11,43 @@ Public Class Form1
         End If
         me_path = Application.ExecutablePath
         ' These are the first three characters of the system folder, the drive root such as "C:\".
+        ' Mono on Unix has no system folder and gives "": the root "/" stands in there.
         sys_path = Mid(System.Environment.GetFolderPath(Environment.SpecialFolder.System), 1, 3)
+        If sys_path = "" Then sys_path = "/"
         ' With the Directory attribute, Dir returns a non-empty name only when the folder exists,
         ' so MkDir runs only when it is missing.
         If Dir(sys_path & "Angel_tem", FileAttribute.Directory) <> "" Then
         Else
-            MkDir(sys_path & "Angel_tem" & "\")
+            MkDir(sys_path & "Angel_tem")
         End If
         Dim tbasm_offset(6), tbasm_LEN(6) As Long
         readfile.File_read2(0, me_path)
-        With readfile
             ' The last 56 bytes of this executable hold seven offset/length pairs, read backwards
             ' from the end. The byte at the highest position comes first in the hex string, so
             ' bytes 10 20 00 00 ending the file give "00002010".
-            tbasm_offset(0) = NOC(Hex(.hex_j(UBound(.hex_j))).PadLeft(2, "0") & Hex(.hex_j(UBound(.hex_j) - 1)).PadLeft(2, "0") & Hex(.hex_j(UBound(.hex_j) - 2)).PadLeft(2, "0") & Hex(.hex_j(UBound(.hex_j) - 3)).PadLeft(2, "0"))
-            tbasm_LEN(0) = NOC(Hex(.hex_j(UBound(.hex_j) - 4)).PadLeft(2, "0") & Hex(.hex_j(UBound(.hex_j) - 5)).PadLeft(2, "0") & Hex(.hex_j(UBound(.hex_j) - 6)).PadLeft(2, "0") & Hex(.hex_j(UBound(.hex_j) - 7)).PadLeft(2, "0"))
-            tbasm_offset(1) = NOC(Hex(.hex_j(UBound(.hex_j) - 8)).PadLeft(2, "0") & Hex(.hex_j(UBound(.hex_j) - 9)).PadLeft(2, "0") & Hex(.hex_j(UBound(.hex_j) - 10)).PadLeft(2, "0") & Hex(.hex_j(UBound(.hex_j) - 11)).PadLeft(2, "0"))
-            tbasm_LEN(1) = NOC(Hex(.hex_j(UBound(.hex_j) - 12)).PadLeft(2, "0") & Hex(.hex_j(UBound(.hex_j) - 13)).PadLeft(2, "0") & Hex(.hex_j(UBound(.hex_j) - 14)).PadLeft(2, "0") & Hex(.hex_j(UBound(.hex_j) - 15)).PadLeft(2, "0"))
-            tbasm_offset(2) = NOC(Hex(.hex_j(UBound(.hex_j) - 16)).PadLeft(2, "0") & Hex(.hex_j(UBound(.hex_j) - 17)).PadLeft(2, "0") & Hex(.hex_j(UBound(.hex_j) - 18)).PadLeft(2, "0") & Hex(.hex_j(UBound(.hex_j) - 19)).PadLeft(2, "0"))
-            tbasm_LEN(2) = NOC(Hex(.hex_j(UBound(.hex_j) - 20)).PadLeft(2, "0") & Hex(.hex_j(UBound(.hex_j) - 21)).PadLeft(2, "0") & Hex(.hex_j(UBound(.hex_j) - 22)).PadLeft(2, "0") & Hex(.hex_j(UBound(.hex_j) - 23)).PadLeft(2, "0"))
-            tbasm_offset(3) = NOC(Hex(.hex_j(UBound(.hex_j) - 24)).PadLeft(2, "0") & Hex(.hex_j(UBound(.hex_j) - 25)).PadLeft(2, "0") & Hex(.hex_j(UBound(.hex_j) - 26)).PadLeft(2, "0") & Hex(.hex_j(UBound(.hex_j) - 27)).PadLeft(2, "0"))
-            tbasm_LEN(3) = NOC(Hex(.hex_j(UBound(.hex_j) - 28)).PadLeft(2, "0") & Hex(.hex_j(UBound(.hex_j) - 29)).PadLeft(2, "0") & Hex(.hex_j(UBound(.hex_j) - 30)).PadLeft(2, "0") & Hex(.hex_j(UBound(.hex_j) - 31)).PadLeft(2, "0"))
-            tbasm_offset(4) = NOC(Hex(.hex_j(UBound(.hex_j) - 32)).PadLeft(2, "0") & Hex(.hex_j(UBound(.hex_j) - 33)).PadLeft(2, "0") & Hex(.hex_j(UBound(.hex_j) - 34)).PadLeft(2, "0") & Hex(.hex_j(UBound(.hex_j) - 35)).PadLeft(2, "0"))
-            tbasm_LEN(4) = NOC(Hex(.hex_j(UBound(.hex_j) - 36)).PadLeft(2, "0") & Hex(.hex_j(UBound(.hex_j) - 37)).PadLeft(2, "0") & Hex(.hex_j(UBound(.hex_j) - 38)).PadLeft(2, "0") & Hex(.hex_j(UBound(.hex_j) - 39)).PadLeft(2, "0"))
-            tbasm_offset(5) = NOC(Hex(.hex_j(UBound(.hex_j) - 40)).PadLeft(2, "0") & Hex(.hex_j(UBound(.hex_j) - 41)).PadLeft(2, "0") & Hex(.hex_j(UBound(.hex_j) - 42)).PadLeft(2, "0") & Hex(.hex_j(UBound(.hex_j) - 43)).PadLeft(2, "0"))
-            tbasm_LEN(5) = NOC(Hex(.hex_j(UBound(.hex_j) - 44)).PadLeft(2, "0") & Hex(.hex_j(UBound(.hex_j) - 45)).PadLeft(2, "0") & Hex(.hex_j(UBound(.hex_j) - 46)).PadLeft(2, "0") & Hex(.hex_j(UBound(.hex_j) - 47)).PadLeft(2, "0"))
-            tbasm_offset(6) = NOC(Hex(.hex_j(UBound(.hex_j) - 48)).PadLeft(2, "0") & Hex(.hex_j(UBound(.hex_j) - 49)).PadLeft(2, "0") & Hex(.hex_j(UBound(.hex_j) - 50)).PadLeft(2, "0") & Hex(.hex_j(UBound(.hex_j) - 51)).PadLeft(2, "0"))
-            tbasm_LEN(6) = NOC(Hex(.hex_j(UBound(.hex_j) - 52)).PadLeft(2, "0") & Hex(.hex_j(UBound(.hex_j) - 53)).PadLeft(2, "0") & Hex(.hex_j(UBound(.hex_j) - 54)).PadLeft(2, "0") & Hex(.hex_j(UBound(.hex_j) - 55)).PadLeft(2, "0"))
+            tbasm_offset(0) = NOC(Hex(hex_j(UBound(hex_j))).PadLeft(2, "0") & Hex(hex_j(UBound(hex_j) - 1)).PadLeft(2, "0") & Hex(hex_j(UBound(hex_j) - 2)).PadLeft(2, "0") & Hex(hex_j(UBound(hex_j) - 3)).PadLeft(2, "0"))
+            tbasm_LEN(0) = NOC(Hex(hex_j(UBound(hex_j) - 4)).PadLeft(2, "0") & Hex(hex_j(UBound(hex_j) - 5)).PadLeft(2, "0") & Hex(hex_j(UBound(hex_j) - 6)).PadLeft(2, "0") & Hex(hex_j(UBound(hex_j) - 7)).PadLeft(2, "0"))
+            tbasm_offset(1) = NOC(Hex(hex_j(UBound(hex_j) - 8)).PadLeft(2, "0") & Hex(hex_j(UBound(hex_j) - 9)).PadLeft(2, "0") & Hex(hex_j(UBound(hex_j) - 10)).PadLeft(2, "0") & Hex(hex_j(UBound(hex_j) - 11)).PadLeft(2, "0"))
+            tbasm_LEN(1) = NOC(Hex(hex_j(UBound(hex_j) - 12)).PadLeft(2, "0") & Hex(hex_j(UBound(hex_j) - 13)).PadLeft(2, "0") & Hex(hex_j(UBound(hex_j) - 14)).PadLeft(2, "0") & Hex(hex_j(UBound(hex_j) - 15)).PadLeft(2, "0"))
+            tbasm_offset(2) = NOC(Hex(hex_j(UBound(hex_j) - 16)).PadLeft(2, "0") & Hex(hex_j(UBound(hex_j) - 17)).PadLeft(2, "0") & Hex(hex_j(UBound(hex_j) - 18)).PadLeft(2, "0") & Hex(hex_j(UBound(hex_j) - 19)).PadLeft(2, "0"))
+            tbasm_LEN(2) = NOC(Hex(hex_j(UBound(hex_j) - 20)).PadLeft(2, "0") & Hex(hex_j(UBound(hex_j) - 21)).PadLeft(2, "0") & Hex(hex_j(UBound(hex_j) - 22)).PadLeft(2, "0") & Hex(hex_j(UBound(hex_j) - 23)).PadLeft(2, "0"))
+            tbasm_offset(3) = NOC(Hex(hex_j(UBound(hex_j) - 24)).PadLeft(2, "0") & Hex(hex_j(UBound(hex_j) - 25)).PadLeft(2, "0") & Hex(hex_j(UBound(hex_j) - 26)).PadLeft(2, "0") & Hex(hex_j(UBound(hex_j) - 27)).PadLeft(2, "0"))
+            tbasm_LEN(3) = NOC(Hex(hex_j(UBound(hex_j) - 28)).PadLeft(2, "0") & Hex(hex_j(UBound(hex_j) - 29)).PadLeft(2, "0") & Hex(hex_j(UBound(hex_j) - 30)).PadLeft(2, "0") & Hex(hex_j(UBound(hex_j) - 31)).PadLeft(2, "0"))
+            tbasm_offset(4) = NOC(Hex(hex_j(UBound(hex_j) - 32)).PadLeft(2, "0") & Hex(hex_j(UBound(hex_j) - 33)).PadLeft(2, "0") & Hex(hex_j(UBound(hex_j) - 34)).PadLeft(2, "0") & Hex(hex_j(UBound(hex_j) - 35)).PadLeft(2, "0"))
+            tbasm_LEN(4) = NOC(Hex(hex_j(UBound(hex_j) - 36)).PadLeft(2, "0") & Hex(hex_j(UBound(hex_j) - 37)).PadLeft(2, "0") & Hex(hex_j(UBound(hex_j) - 38)).PadLeft(2, "0") & Hex(hex_j(UBound(hex_j) - 39)).PadLeft(2, "0"))
+            tbasm_offset(5) = NOC(Hex(hex_j(UBound(hex_j) - 40)).PadLeft(2, "0") & Hex(hex_j(UBound(hex_j) - 41)).PadLeft(2, "0") & Hex(hex_j(UBound(hex_j) - 42)).PadLeft(2, "0") & Hex(hex_j(UBound(hex_j) - 43)).PadLeft(2, "0"))
+            tbasm_LEN(5) = NOC(Hex(hex_j(UBound(hex_j) - 44)).PadLeft(2, "0") & Hex(hex_j(UBound(hex_j) - 45)).PadLeft(2, "0") & Hex(hex_j(UBound(hex_j) - 46)).PadLeft(2, "0") & Hex(hex_j(UBound(hex_j) - 47)).PadLeft(2, "0"))
+            tbasm_offset(6) = NOC(Hex(hex_j(UBound(hex_j) - 48)).PadLeft(2, "0") & Hex(hex_j(UBound(hex_j) - 49)).PadLeft(2, "0") & Hex(hex_j(UBound(hex_j) - 50)).PadLeft(2, "0") & Hex(hex_j(UBound(hex_j) - 51)).PadLeft(2, "0"))
+            tbasm_LEN(6) = NOC(Hex(hex_j(UBound(hex_j) - 52)).PadLeft(2, "0") & Hex(hex_j(UBound(hex_j) - 53)).PadLeft(2, "0") & Hex(hex_j(UBound(hex_j) - 54)).PadLeft(2, "0") & Hex(hex_j(UBound(hex_j) - 55)).PadLeft(2, "0"))
             File_read(tbasm_offset(0), tbasm_LEN(0), me_path)
-            .hex_xie = .hex_j
-            File_Write2(0, UBound(.hex_j), sys_path & "Angel_tem\" & "0.bin")
+            hex_xie = hex_j
+            File_Write2(0, UBound(hex_j), sys_path & "Angel_tem\" & "0.bin")
             File_read(tbasm_offset(1), tbasm_LEN(1), me_path)
-            .hex_xie = .hex_j
-            File_Write2(0, UBound(.hex_j), sys_path & "Angel_tem\" & "1.bin")
+            hex_xie = hex_j
+            File_Write2(0, UBound(hex_j), sys_path & "Angel_tem\" & "1.bin")
             File_read(tbasm_offset(2), tbasm_LEN(2), me_path)
-            .hex_xie = .hex_j
-            File_Write2(0, UBound(.hex_j), sys_path & "Angel_tem\" & "2.bin")
+            hex_xie = hex_j
+            File_Write2(0, UBound(hex_j), sys_path & "Angel_tem\" & "2.bin")
             ' Button1 picks which parts to install by whether 3.bin to 6.bin exist. Files left by
             ' an earlier run must go before this payload's parts are written.
             If IO.File.Exists(sys_path & "Angel_tem\" & "3.bin") = False Then
@@ -69,48 +70,47 @@ Public Class Form1
             ' part is skipped at install time.
             If tbasm_LEN(3) <> 0 Then
                 File_read(tbasm_offset(3), tbasm_LEN(3), me_path)
-                .hex_xie = .hex_j
-                File_Write2(0, UBound(.hex_j), sys_path & "Angel_tem\" & "3.bin")
+                hex_xie = hex_j
+                File_Write2(0, UBound(hex_j), sys_path & "Angel_tem\" & "3.bin")
             End If
             If tbasm_LEN(4) <> 0 Then
                 File_read(tbasm_offset(4), tbasm_LEN(4), me_path)
-                .hex_xie = .hex_j
-                File_Write2(0, UBound(.hex_j), sys_path & "Angel_tem\" & "4.bin")
+                hex_xie = hex_j
+                File_Write2(0, UBound(hex_j), sys_path & "Angel_tem\" & "4.bin")
             End If
             If tbasm_LEN(5) <> 0 Then
                 File_read(tbasm_offset(5), tbasm_LEN(5), me_path)
-                .hex_xie = .hex_j
-                File_Write2(0, UBound(.hex_j), sys_path & "Angel_tem\" & "5.bin")
+                hex_xie = hex_j
+                File_Write2(0, UBound(hex_j), sys_path & "Angel_tem\" & "5.bin")
             End If
             If tbasm_LEN(6) <> 0 Then
                 File_read(tbasm_offset(6), tbasm_LEN(6), me_path)
-                .hex_xie = .hex_j
-                File_Write2(0, UBound(.hex_j), sys_path & "Angel_tem\" & "6.bin")
+                hex_xie = hex_j
+                File_Write2(0, UBound(hex_j), sys_path & "Angel_tem\" & "6.bin")
             End If
-        End With
-        ' Image.FromFile keeps 2.bin locked while the picture is shown.
-        PictureBox1.Image = Image.FromFile(sys_path & "Angel_tem\" & "2.bin")
+        ' The stream is left open, so 2.bin stays locked while the picture is shown.
+        PictureBox1.Image = Image.FromStream(IO.File.OpenRead(sys_path & "Angel_tem\" & "2.bin"))
         Dim buf As String
         Dim C As Integer
         ' The value comes back null-terminated in this 100-character buffer. Anything longer than
         ' 99 characters is cut off.
         buf = New String(" ", 100)
         GetPrivateProfileString("Shin Sangokumusou 5", "about", "", buf, 100, (sys_path & "Angel_tem\" & "1.bin"))
-        C = InStr(buf, Chr$(0))
+        C = InStr(buf, Chr(0))
         ' "[crlf]" in the about text becomes a line break.
         Label2.Text = Replace(Trim(Mid$(buf, 1, C - 1)), "[crlf]", vbCrLf)
         GetPrivateProfileString("Shin Sangokumusou 5", "act1", "", buf, 100, (sys_path & "Angel_tem\" & "1.bin"))
-        C = InStr(buf, Chr$(0))
+        C = InStr(buf, Chr(0))
         ' Val gives 0 when the key is missing or not numeric.
         tag_n(0) = Val(Trim(Mid$(buf, 1, C - 1)))
         GetPrivateProfileString("Shin Sangokumusou 5", "act2", "", buf, 100, (sys_path & "Angel_tem\" & "1.bin"))
-        C = InStr(buf, Chr$(0))
+        C = InStr(buf, Chr(0))
         tag_n(1) = Val(Trim(Mid$(buf, 1, C - 1)))
         GetPrivateProfileString("Shin Sangokumusou 5", "pic1", "", buf, 100, (sys_path & "Angel_tem\" & "1.bin"))
-        C = InStr(buf, Chr$(0))
+        C = InStr(buf, Chr(0))
         tag_n(2) = Val(Trim(Mid$(buf, 1, C - 1)))
         GetPrivateProfileString("Shin Sangokumusou 5", "pic2", "", buf, 100, (sys_path & "Angel_tem\" & "1.bin"))
-        C = InStr(buf, Chr$(0))
+        C = InStr(buf, Chr(0))
         tag_n(3) = Val(Trim(Mid$(buf, 1, C - 1)))
     End Sub
 
