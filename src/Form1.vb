@@ -122,8 +122,9 @@ Public Class Form1
             Dim path As String
             Dim tlen_, toff_, Leng As Long
             path = FolderBrowserDialog1.SelectedPath
-            ' Windows file names ignore case, so this also finds LINKDATA.BIN.
-            If IO.File.Exists(path & "\" & "linkdata.bin") = False Then
+            ' The archive under the name that every step below uses, as file systems that tell
+            ' case apart need.
+            If IO.File.Exists(path & "\" & "LINKDATA.BIN") = False Then
                 MsgBox("没有检测到游戏，您选择的游戏文件夹可能有误。")
                 Exit Sub
             End If
@@ -148,6 +149,8 @@ Public Class Form1
                 File_read(tag_n(0) * 12, 12, sys_path & "Angel_tem\" & "0.bin")
                 readfile.hex_xie = readfile.hex_j
                 File_Write(tag_n(0) * 12, 12, path & "\" & "LINKDATA.IDX")
+                ' The entry's new size shifts every later entry: read the offsets again.
+                file_info(path & "\" & "LINKDATA.IDX")
             End If
             If IO.File.Exists(sys_path & "Angel_tem\" & "3.bin") = False Then
             Else
@@ -161,9 +164,10 @@ Public Class Form1
                 readfile.hex_xie = readfile.hex_j
                 File_Write(toff_, tlen_, path & "\" & "LINKDATA.BIN")
 
-                File_read(tag_n(0) * 12, 12, sys_path & "Angel_tem\" & "0.bin")
+                File_read(tag_n(1) * 12, 12, sys_path & "Angel_tem\" & "0.bin")
                 readfile.hex_xie = readfile.hex_j
-                File_Write(tag_n(0) * 12, 12, path & "\" & "LINKDATA.IDX")
+                File_Write(tag_n(1) * 12, 12, path & "\" & "LINKDATA.IDX")
+                file_info(path & "\" & "LINKDATA.IDX")
             End If
             If IO.File.Exists(sys_path & "Angel_tem\" & "6.bin") = False Then
             Else
