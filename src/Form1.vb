@@ -194,6 +194,10 @@ Public Class Form1
 
 
     Private Sub LinkLabel1_LinkClicked(ByVal sender As System.Object, ByVal e As System.Windows.Forms.LinkLabelLinkClickedEventArgs) Handles LinkLabel1.LinkClicked
-        System.Diagnostics.Process.Start("http://3dmgame.chnren.com/")
+        If Environment.OSVersion.Platform = PlatformID.Unix Then
+            System.Diagnostics.Process.Start("xdg-open", "http://3dmgame.chnren.com/")
+        Else
+            System.Diagnostics.Process.Start("http://3dmgame.chnren.com/")
+        End If
     End Sub
 End Class
