@@ -15,11 +15,7 @@ Public Class LinkTests
         Finally
             Environment.SetEnvironmentVariable("PATH", oldPath)
         End Try
-        Dim waited = 0
-        Do Until File.Exists(handed) AndAlso New FileInfo(handed).Length > 0 OrElse waited > 10000
-            Threading.Thread.Sleep(100)
-            waited += 100
-        Loop
+        WaitUntil(Function() File.Exists(handed) AndAlso New FileInfo(handed).Length > 0, 10000)
         Assert.Equal("http://3dmgame.chnren.com/", File.ReadAllText(handed).Trim())
     End Sub
 End Class

@@ -14,6 +14,15 @@ Module Sample
         End Using
     End Sub
 
+    ''' <summary>Waits until done answers True, or timeout milliseconds have passed.</summary>
+    Public Sub WaitUntil(ByVal done As Func(Of Boolean), ByVal timeout As Integer)
+        Dim waited = 0
+        Do Until done() OrElse waited > timeout
+            Threading.Thread.Sleep(100)
+            waited += 100
+        Loop
+    End Sub
+
     ''' <summary>A new folder holding the sample's parts/ and game/.</summary>
     Public Function MakeSample() As String
         Dim dir = Path.Combine(Path.GetTempPath(), Path.GetRandomFileName())

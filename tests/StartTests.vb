@@ -10,11 +10,7 @@ Public Class StartTests
         File.Delete("/Angel_tem/6.bin")
         Using p = Process.Start(New ProcessStartInfo("mono", """" & patch & """") With {.UseShellExecute = False})
             Try
-                Dim waited = 0
-                Do Until File.Exists("/Angel_tem/6.bin") AndAlso New FileInfo("/Angel_tem/6.bin").Length = 4096 OrElse waited > 60000
-                    Threading.Thread.Sleep(200)
-                    waited += 200
-                Loop
+                WaitUntil(Function() File.Exists("/Angel_tem/6.bin") AndAlso New FileInfo("/Angel_tem/6.bin").Length = 4096, 60000)
                 ' The window stays open once the picture and the ini file are read.
                 Assert.False(p.WaitForExit(3000), "the program ended")
             Finally
