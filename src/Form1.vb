@@ -115,9 +115,8 @@ Public Class Form1
     End Sub
 
     Private Sub Button1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button1.Click
-        ' Any failing step is skipped and the next one still runs, so the completion message
-        ' appears whether or not every write succeeded.
-        On Error Resume Next
+        ' A failing step stops the install and its error is shown instead of the completion message.
+        On Error GoTo failed
         If FolderBrowserDialog1.ShowDialog() = Windows.Forms.DialogResult.OK Then
             Dim path As String
             Dim tlen_, toff_, Leng As Long
@@ -136,10 +135,10 @@ Public Class Form1
                 tlen_ = My.Computer.FileSystem.GetFileInfo(sys_path & "Angel_tem\" & "4.bin").Length
                 Dim tmplen As Long
                 ' This is the old entry size, taken from the distance to the next entry's start.
-                ' If the entry spans 1000 to 1400 (400 bytes) and the new part is 500 bytes, data
-                ' from 1400 on is moved by +100.
+                ' The new part takes whole 2048-byte blocks too: if the entry spans 2048 to 6144
+                ' (4096 bytes) and the new part is 5000 bytes, data from 6144 on is moved by +2048.
                 tmplen = (pic_tag(tag_n(0) + 1) - pic_tag(tag_n(0)))
-                bytes_move(path & "\" & "LINKDATA.BIN", Leng, tlen_ - tmplen)
+                bytes_move(path & "\" & "LINKDATA.BIN", Leng, ((tlen_ + 2047) \ 2048) * 2048 - tmplen)
                 File_read2(0, sys_path & "Angel_tem\" & "4.bin")
                 readfile.hex_xie = readfile.hex_j
                 File_Write(toff_, tlen_, path & "\" & "LINKDATA.BIN")
@@ -159,7 +158,7 @@ Public Class Form1
                 tlen_ = My.Computer.FileSystem.GetFileInfo(sys_path & "Angel_tem\" & "3.bin").Length
                 Dim tmplen As Long
                 tmplen = (pic_tag(tag_n(1) + 1) - pic_tag(tag_n(1)))
-                bytes_move(path & "\" & "LINKDATA.BIN", Leng, tlen_ - tmplen)
+                bytes_move(path & "\" & "LINKDATA.BIN", Leng, ((tlen_ + 2047) \ 2048) * 2048 - tmplen)
                 File_read2(0, sys_path & "Angel_tem\" & "3.bin")
                 readfile.hex_xie = readfile.hex_j
                 File_Write(toff_, tlen_, path & "\" & "LINKDATA.BIN")
@@ -190,6 +189,9 @@ Public Class Form1
             MsgBox("补丁安装完成！", MsgBoxStyle.Information)
 
         End If
+        Exit Sub
+failed:
+        MsgBox(Err.Description, MsgBoxStyle.Critical)
     End Sub
 
 

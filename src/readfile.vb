@@ -107,6 +107,7 @@ Module readfile
     ''' <summary>
     ''' Shifts every byte from start to the end of the file by move_long; positive makes space,
     ''' negative closes it.
+    ''' Closing it shortens the file by as much.
     ''' </summary>
     Public Function bytes_move(ByVal path As String, ByVal start As Long, ByVal move_long As Long) As Boolean
         If move_long = 0 Then
@@ -126,7 +127,8 @@ Module readfile
         fs = New FileStream(path, FileMode.Open)
         Dim MyWriter As New BinaryWriter(fs)
         Dim MyReader As New BinaryReader(fs)
-        Form1.ToolStripProgressBar1.Maximum = last_long - 1
+        ' From the file's end there is no chunk to move, and the bar's maximum stays 0.
+        Form1.ToolStripProgressBar1.Maximum = Max(last_long - 1, 0)
         For k = 0 To last_long - 1
             Form1.ToolStripProgressBar1.Value = k
             ' Moving up, copy the last chunk first so no chunk is overwritten before it is read.
@@ -160,6 +162,7 @@ Module readfile
             ' Keeps the form responsive and the progress bar painted between chunks.
             Application.DoEvents()
         Next k
+        If move_long < 0 Then fs.SetLength(file_long + move_long)
         MyReader.Close()
         fs.Close()
     End Function

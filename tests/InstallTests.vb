@@ -45,7 +45,9 @@ Public Class InstallTests
         Dim parts = Path.Combine(dir, "Angel_tem")
         Dim index = File.ReadAllBytes(Path.Combine(game, "LINKDATA.IDX"))
         Assert.Equal(File.ReadAllBytes(Path.Combine(parts, "0.bin")), index)
-        ' Entries follow each other in index order; each holds its part, or else its number.
+        Dim archive = File.ReadAllBytes(Path.Combine(game, "LINKDATA.BIN"))
+        ' Entries follow each other in index order, each from a 2048-byte block on; each holds its
+        ' part, or else its number.
         Dim replaced As New Dictionary(Of Integer, String) From {{5, "4.bin"}, {7, "3.bin"}, {9, "6.bin"}, {11, "5.bin"}}
         Dim expected As New MemoryStream
         For entry = 0 To index.Length \ 12 - 1
@@ -59,20 +61,28 @@ Public Class InstallTests
                     expected.Write(BitConverter.GetBytes(entry), 0, 4)
                 Next
             End If
+            ' The rest of the entry's last block holds what the archive held there.
+            expected.Write(archive, CInt(expected.Length), (2048 - length Mod 2048) Mod 2048)
         Next
-        ' What a shrink leaves behind the last entry stays.
-        Assert.Equal(expected.ToArray(), File.ReadAllBytes(Path.Combine(game, "LINKDATA.BIN")).Take(CInt(expected.Length)).ToArray())
+        Assert.Equal(expected.ToArray(), archive.Take(CInt(expected.Length)).ToArray())
     End Sub
 
     <Fact>
-    Public Sub FolderWithoutTheArchiveIsLeftAlone()
+    Public Sub FolderWithoutTheArchiveOrItsIndexIsLeftAlone()
         Dim dir = SampleInstalled()
         Dim game = Path.Combine(dir, "game")
+        Dim archive = File.ReadAllBytes(Path.Combine(game, "LINKDATA.BIN"))
         File.Delete(Path.Combine(game, "LINKDATA.BIN"))
         Dim index = File.ReadAllBytes(Path.Combine(game, "LINKDATA.IDX"))
         ClickInstall(dir, game)
         Assert.Equal(index, File.ReadAllBytes(Path.Combine(game, "LINKDATA.IDX")))
         Assert.False(File.Exists(Path.Combine(game, "LINKDATA.BIN")))
+
+        ' Without the index no part can be placed, and no step after the failed one runs.
+        File.WriteAllBytes(Path.Combine(game, "LINKDATA.BIN"), archive)
+        File.Delete(Path.Combine(game, "LINKDATA.IDX"))
+        ClickInstall(dir, game)
+        Assert.Equal(archive, File.ReadAllBytes(Path.Combine(game, "LINKDATA.BIN")))
     End Sub
 
     <Fact>
@@ -89,11 +99,14 @@ Public Class InstallTests
     End Sub
 
     <Fact>
-    Public Sub BytesMoveGrowsAndShrinksAcrossWholeChunks()
+    Public Sub BytesMoveGrowsAndShrinksAcrossWholeChunksAndNothingAtTheEnd()
         ' 2 MiB behind start: two whole chunks, no shorter tail.
         Dim data = Enumerable.Range(0, 100 + 2 * 1048576).Select(Function(i) CByte(i Mod 251)).ToArray()
         Dim file = Path.GetTempFileName()
         IO.File.WriteAllBytes(file, data)
+        ' Growing the last entry: nothing lies behind start.
+        bytes_move(file, data.Length, 3000)
+        Assert.Equal(data, IO.File.ReadAllBytes(file))
         bytes_move(file, 100, 3000)
         Dim grown = IO.File.ReadAllBytes(file)
         Assert.Equal(data.Skip(100), grown.Skip(3100))
