@@ -20,32 +20,32 @@ Public Class Form1
         Else
             MkDir(sys_path & "Angel_tem")
         End If
-        Dim tbasm_offset(6), tbasm_LEN(6) As Long
+        Dim part_offset(6), part_len(6) As Long
         readfile.File_read2(0, me_path)
             ' The last 56 bytes of this executable hold seven offset/length pairs, read backwards
             ' from the end. The byte at the highest position comes first in the hex string, so
             ' bytes 10 20 00 00 ending the file give "00002010".
-            tbasm_offset(0) = NOC(Hex(hex_j(UBound(hex_j))).PadLeft(2, "0") & Hex(hex_j(UBound(hex_j) - 1)).PadLeft(2, "0") & Hex(hex_j(UBound(hex_j) - 2)).PadLeft(2, "0") & Hex(hex_j(UBound(hex_j) - 3)).PadLeft(2, "0"))
-            tbasm_LEN(0) = NOC(Hex(hex_j(UBound(hex_j) - 4)).PadLeft(2, "0") & Hex(hex_j(UBound(hex_j) - 5)).PadLeft(2, "0") & Hex(hex_j(UBound(hex_j) - 6)).PadLeft(2, "0") & Hex(hex_j(UBound(hex_j) - 7)).PadLeft(2, "0"))
-            tbasm_offset(1) = NOC(Hex(hex_j(UBound(hex_j) - 8)).PadLeft(2, "0") & Hex(hex_j(UBound(hex_j) - 9)).PadLeft(2, "0") & Hex(hex_j(UBound(hex_j) - 10)).PadLeft(2, "0") & Hex(hex_j(UBound(hex_j) - 11)).PadLeft(2, "0"))
-            tbasm_LEN(1) = NOC(Hex(hex_j(UBound(hex_j) - 12)).PadLeft(2, "0") & Hex(hex_j(UBound(hex_j) - 13)).PadLeft(2, "0") & Hex(hex_j(UBound(hex_j) - 14)).PadLeft(2, "0") & Hex(hex_j(UBound(hex_j) - 15)).PadLeft(2, "0"))
-            tbasm_offset(2) = NOC(Hex(hex_j(UBound(hex_j) - 16)).PadLeft(2, "0") & Hex(hex_j(UBound(hex_j) - 17)).PadLeft(2, "0") & Hex(hex_j(UBound(hex_j) - 18)).PadLeft(2, "0") & Hex(hex_j(UBound(hex_j) - 19)).PadLeft(2, "0"))
-            tbasm_LEN(2) = NOC(Hex(hex_j(UBound(hex_j) - 20)).PadLeft(2, "0") & Hex(hex_j(UBound(hex_j) - 21)).PadLeft(2, "0") & Hex(hex_j(UBound(hex_j) - 22)).PadLeft(2, "0") & Hex(hex_j(UBound(hex_j) - 23)).PadLeft(2, "0"))
-            tbasm_offset(3) = NOC(Hex(hex_j(UBound(hex_j) - 24)).PadLeft(2, "0") & Hex(hex_j(UBound(hex_j) - 25)).PadLeft(2, "0") & Hex(hex_j(UBound(hex_j) - 26)).PadLeft(2, "0") & Hex(hex_j(UBound(hex_j) - 27)).PadLeft(2, "0"))
-            tbasm_LEN(3) = NOC(Hex(hex_j(UBound(hex_j) - 28)).PadLeft(2, "0") & Hex(hex_j(UBound(hex_j) - 29)).PadLeft(2, "0") & Hex(hex_j(UBound(hex_j) - 30)).PadLeft(2, "0") & Hex(hex_j(UBound(hex_j) - 31)).PadLeft(2, "0"))
-            tbasm_offset(4) = NOC(Hex(hex_j(UBound(hex_j) - 32)).PadLeft(2, "0") & Hex(hex_j(UBound(hex_j) - 33)).PadLeft(2, "0") & Hex(hex_j(UBound(hex_j) - 34)).PadLeft(2, "0") & Hex(hex_j(UBound(hex_j) - 35)).PadLeft(2, "0"))
-            tbasm_LEN(4) = NOC(Hex(hex_j(UBound(hex_j) - 36)).PadLeft(2, "0") & Hex(hex_j(UBound(hex_j) - 37)).PadLeft(2, "0") & Hex(hex_j(UBound(hex_j) - 38)).PadLeft(2, "0") & Hex(hex_j(UBound(hex_j) - 39)).PadLeft(2, "0"))
-            tbasm_offset(5) = NOC(Hex(hex_j(UBound(hex_j) - 40)).PadLeft(2, "0") & Hex(hex_j(UBound(hex_j) - 41)).PadLeft(2, "0") & Hex(hex_j(UBound(hex_j) - 42)).PadLeft(2, "0") & Hex(hex_j(UBound(hex_j) - 43)).PadLeft(2, "0"))
-            tbasm_LEN(5) = NOC(Hex(hex_j(UBound(hex_j) - 44)).PadLeft(2, "0") & Hex(hex_j(UBound(hex_j) - 45)).PadLeft(2, "0") & Hex(hex_j(UBound(hex_j) - 46)).PadLeft(2, "0") & Hex(hex_j(UBound(hex_j) - 47)).PadLeft(2, "0"))
-            tbasm_offset(6) = NOC(Hex(hex_j(UBound(hex_j) - 48)).PadLeft(2, "0") & Hex(hex_j(UBound(hex_j) - 49)).PadLeft(2, "0") & Hex(hex_j(UBound(hex_j) - 50)).PadLeft(2, "0") & Hex(hex_j(UBound(hex_j) - 51)).PadLeft(2, "0"))
-            tbasm_LEN(6) = NOC(Hex(hex_j(UBound(hex_j) - 52)).PadLeft(2, "0") & Hex(hex_j(UBound(hex_j) - 53)).PadLeft(2, "0") & Hex(hex_j(UBound(hex_j) - 54)).PadLeft(2, "0") & Hex(hex_j(UBound(hex_j) - 55)).PadLeft(2, "0"))
-            File_read(tbasm_offset(0), tbasm_LEN(0), me_path)
+            part_offset(0) = NOC(Hex(hex_j(UBound(hex_j))).PadLeft(2, "0") & Hex(hex_j(UBound(hex_j) - 1)).PadLeft(2, "0") & Hex(hex_j(UBound(hex_j) - 2)).PadLeft(2, "0") & Hex(hex_j(UBound(hex_j) - 3)).PadLeft(2, "0"))
+            part_len(0) = NOC(Hex(hex_j(UBound(hex_j) - 4)).PadLeft(2, "0") & Hex(hex_j(UBound(hex_j) - 5)).PadLeft(2, "0") & Hex(hex_j(UBound(hex_j) - 6)).PadLeft(2, "0") & Hex(hex_j(UBound(hex_j) - 7)).PadLeft(2, "0"))
+            part_offset(1) = NOC(Hex(hex_j(UBound(hex_j) - 8)).PadLeft(2, "0") & Hex(hex_j(UBound(hex_j) - 9)).PadLeft(2, "0") & Hex(hex_j(UBound(hex_j) - 10)).PadLeft(2, "0") & Hex(hex_j(UBound(hex_j) - 11)).PadLeft(2, "0"))
+            part_len(1) = NOC(Hex(hex_j(UBound(hex_j) - 12)).PadLeft(2, "0") & Hex(hex_j(UBound(hex_j) - 13)).PadLeft(2, "0") & Hex(hex_j(UBound(hex_j) - 14)).PadLeft(2, "0") & Hex(hex_j(UBound(hex_j) - 15)).PadLeft(2, "0"))
+            part_offset(2) = NOC(Hex(hex_j(UBound(hex_j) - 16)).PadLeft(2, "0") & Hex(hex_j(UBound(hex_j) - 17)).PadLeft(2, "0") & Hex(hex_j(UBound(hex_j) - 18)).PadLeft(2, "0") & Hex(hex_j(UBound(hex_j) - 19)).PadLeft(2, "0"))
+            part_len(2) = NOC(Hex(hex_j(UBound(hex_j) - 20)).PadLeft(2, "0") & Hex(hex_j(UBound(hex_j) - 21)).PadLeft(2, "0") & Hex(hex_j(UBound(hex_j) - 22)).PadLeft(2, "0") & Hex(hex_j(UBound(hex_j) - 23)).PadLeft(2, "0"))
+            part_offset(3) = NOC(Hex(hex_j(UBound(hex_j) - 24)).PadLeft(2, "0") & Hex(hex_j(UBound(hex_j) - 25)).PadLeft(2, "0") & Hex(hex_j(UBound(hex_j) - 26)).PadLeft(2, "0") & Hex(hex_j(UBound(hex_j) - 27)).PadLeft(2, "0"))
+            part_len(3) = NOC(Hex(hex_j(UBound(hex_j) - 28)).PadLeft(2, "0") & Hex(hex_j(UBound(hex_j) - 29)).PadLeft(2, "0") & Hex(hex_j(UBound(hex_j) - 30)).PadLeft(2, "0") & Hex(hex_j(UBound(hex_j) - 31)).PadLeft(2, "0"))
+            part_offset(4) = NOC(Hex(hex_j(UBound(hex_j) - 32)).PadLeft(2, "0") & Hex(hex_j(UBound(hex_j) - 33)).PadLeft(2, "0") & Hex(hex_j(UBound(hex_j) - 34)).PadLeft(2, "0") & Hex(hex_j(UBound(hex_j) - 35)).PadLeft(2, "0"))
+            part_len(4) = NOC(Hex(hex_j(UBound(hex_j) - 36)).PadLeft(2, "0") & Hex(hex_j(UBound(hex_j) - 37)).PadLeft(2, "0") & Hex(hex_j(UBound(hex_j) - 38)).PadLeft(2, "0") & Hex(hex_j(UBound(hex_j) - 39)).PadLeft(2, "0"))
+            part_offset(5) = NOC(Hex(hex_j(UBound(hex_j) - 40)).PadLeft(2, "0") & Hex(hex_j(UBound(hex_j) - 41)).PadLeft(2, "0") & Hex(hex_j(UBound(hex_j) - 42)).PadLeft(2, "0") & Hex(hex_j(UBound(hex_j) - 43)).PadLeft(2, "0"))
+            part_len(5) = NOC(Hex(hex_j(UBound(hex_j) - 44)).PadLeft(2, "0") & Hex(hex_j(UBound(hex_j) - 45)).PadLeft(2, "0") & Hex(hex_j(UBound(hex_j) - 46)).PadLeft(2, "0") & Hex(hex_j(UBound(hex_j) - 47)).PadLeft(2, "0"))
+            part_offset(6) = NOC(Hex(hex_j(UBound(hex_j) - 48)).PadLeft(2, "0") & Hex(hex_j(UBound(hex_j) - 49)).PadLeft(2, "0") & Hex(hex_j(UBound(hex_j) - 50)).PadLeft(2, "0") & Hex(hex_j(UBound(hex_j) - 51)).PadLeft(2, "0"))
+            part_len(6) = NOC(Hex(hex_j(UBound(hex_j) - 52)).PadLeft(2, "0") & Hex(hex_j(UBound(hex_j) - 53)).PadLeft(2, "0") & Hex(hex_j(UBound(hex_j) - 54)).PadLeft(2, "0") & Hex(hex_j(UBound(hex_j) - 55)).PadLeft(2, "0"))
+            File_read(part_offset(0), part_len(0), me_path)
             hex_xie = hex_j
             File_Write2(0, UBound(hex_j), sys_path & "Angel_tem\" & "0.bin")
-            File_read(tbasm_offset(1), tbasm_LEN(1), me_path)
+            File_read(part_offset(1), part_len(1), me_path)
             hex_xie = hex_j
             File_Write2(0, UBound(hex_j), sys_path & "Angel_tem\" & "1.bin")
-            File_read(tbasm_offset(2), tbasm_LEN(2), me_path)
+            File_read(part_offset(2), part_len(2), me_path)
             hex_xie = hex_j
             File_Write2(0, UBound(hex_j), sys_path & "Angel_tem\" & "2.bin")
             ' Button1 picks which parts to install by whether 3.bin to 6.bin exist. Files left by
@@ -68,23 +68,23 @@ Public Class Form1
             End If
             ' A zero length marks an absent optional part. Its file is then not created, so that
             ' part is skipped at install time.
-            If tbasm_LEN(3) <> 0 Then
-                File_read(tbasm_offset(3), tbasm_LEN(3), me_path)
+            If part_len(3) <> 0 Then
+                File_read(part_offset(3), part_len(3), me_path)
                 hex_xie = hex_j
                 File_Write2(0, UBound(hex_j), sys_path & "Angel_tem\" & "3.bin")
             End If
-            If tbasm_LEN(4) <> 0 Then
-                File_read(tbasm_offset(4), tbasm_LEN(4), me_path)
+            If part_len(4) <> 0 Then
+                File_read(part_offset(4), part_len(4), me_path)
                 hex_xie = hex_j
                 File_Write2(0, UBound(hex_j), sys_path & "Angel_tem\" & "4.bin")
             End If
-            If tbasm_LEN(5) <> 0 Then
-                File_read(tbasm_offset(5), tbasm_LEN(5), me_path)
+            If part_len(5) <> 0 Then
+                File_read(part_offset(5), part_len(5), me_path)
                 hex_xie = hex_j
                 File_Write2(0, UBound(hex_j), sys_path & "Angel_tem\" & "5.bin")
             End If
-            If tbasm_LEN(6) <> 0 Then
-                File_read(tbasm_offset(6), tbasm_LEN(6), me_path)
+            If part_len(6) <> 0 Then
+                File_read(part_offset(6), part_len(6), me_path)
                 hex_xie = hex_j
                 File_Write2(0, UBound(hex_j), sys_path & "Angel_tem\" & "6.bin")
             End If
