@@ -119,7 +119,7 @@ Public Class Form1
         On Error GoTo failed
         If FolderBrowserDialog1.ShowDialog() = Windows.Forms.DialogResult.OK Then
             Dim path As String
-            Dim tlen_, toff_, Leng As Long
+            Dim tlen_, toff_, next_off As Long
             path = FolderBrowserDialog1.SelectedPath
             ' The archive under the name that every step below uses, as file systems that tell
             ' case apart need.
@@ -131,14 +131,14 @@ Public Class Form1
             If IO.File.Exists(sys_path & "Angel_tem\" & "4.bin") = False Then
             Else
                 toff_ = pic_tag(tag_n(0))
-                Leng = pic_tag(tag_n(0) + 1)
+                next_off = pic_tag(tag_n(0) + 1)
                 tlen_ = My.Computer.FileSystem.GetFileInfo(sys_path & "Angel_tem\" & "4.bin").Length
-                Dim tmplen As Long
+                Dim old_len As Long
                 ' This is the old entry size, taken from the distance to the next entry's start.
                 ' The new part takes whole 2048-byte blocks too: if the entry spans 2048 to 6144
                 ' (4096 bytes) and the new part is 5000 bytes, data from 6144 on is moved by +2048.
-                tmplen = (pic_tag(tag_n(0) + 1) - pic_tag(tag_n(0)))
-                bytes_move(path & "\" & "LINKDATA.BIN", Leng, ((tlen_ + 2047) \ 2048) * 2048 - tmplen)
+                old_len = (pic_tag(tag_n(0) + 1) - pic_tag(tag_n(0)))
+                bytes_move(path & "\" & "LINKDATA.BIN", next_off, ((tlen_ + 2047) \ 2048) * 2048 - old_len)
                 File_read2(0, sys_path & "Angel_tem\" & "4.bin")
                 readfile.hex_xie = readfile.hex_j
                 File_Write(toff_, tlen_, path & "\" & "LINKDATA.BIN")
@@ -154,11 +154,11 @@ Public Class Form1
             If IO.File.Exists(sys_path & "Angel_tem\" & "3.bin") = False Then
             Else
                 toff_ = pic_tag(tag_n(1))
-                Leng = pic_tag(tag_n(1) + 1)
+                next_off = pic_tag(tag_n(1) + 1)
                 tlen_ = My.Computer.FileSystem.GetFileInfo(sys_path & "Angel_tem\" & "3.bin").Length
-                Dim tmplen As Long
-                tmplen = (pic_tag(tag_n(1) + 1) - pic_tag(tag_n(1)))
-                bytes_move(path & "\" & "LINKDATA.BIN", Leng, ((tlen_ + 2047) \ 2048) * 2048 - tmplen)
+                Dim old_len As Long
+                old_len = (pic_tag(tag_n(1) + 1) - pic_tag(tag_n(1)))
+                bytes_move(path & "\" & "LINKDATA.BIN", next_off, ((tlen_ + 2047) \ 2048) * 2048 - old_len)
                 File_read2(0, sys_path & "Angel_tem\" & "3.bin")
                 readfile.hex_xie = readfile.hex_j
                 File_Write(toff_, tlen_, path & "\" & "LINKDATA.BIN")
