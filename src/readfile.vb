@@ -114,15 +114,15 @@ Module readfile
             Exit Function
         End If
         Dim file_long As Long = My.Computer.FileSystem.GetFileInfo(path).Length
-        Dim k, a, last_long As Long
+        Dim k, tail_long, last_long As Long
         Dim fs As FileStream
         ' Chunk count and tail size: 2.5 MB past start gives 3 chunks with a 524288-byte tail.
         If (file_long - start) Mod 1048576 = 0 Then
             last_long = (file_long - start) \ 1048576
-            a = 1048576
+            tail_long = 1048576
         Else
             last_long = (file_long - start) \ 1048576 + 1
-            a = (file_long - start) Mod 1048576
+            tail_long = (file_long - start) Mod 1048576
         End If
         fs = New FileStream(path, FileMode.Open)
         Dim MyWriter As New BinaryWriter(fs)
@@ -135,8 +135,8 @@ Module readfile
             If move_long > 0 Then
                 If k = 0 Then
                     MyReader.BaseStream.Seek(start + 1048576 * (last_long - k - 1), SeekOrigin.Begin)
-                    ReDim hex_j(a - 1)
-                    hex_j = MyReader.ReadBytes(a)
+                    ReDim hex_j(tail_long - 1)
+                    hex_j = MyReader.ReadBytes(tail_long)
                 Else
                     MyReader.BaseStream.Seek(start + 1048576 * (last_long - k - 1), SeekOrigin.Begin)
                     ReDim hex_j(1048576 - 1)
@@ -149,8 +149,8 @@ Module readfile
                 ' final chunk.
                 If k = last_long - 1 Then
                     MyReader.BaseStream.Seek(start + 1048576 * k, SeekOrigin.Begin)
-                    ReDim hex_j(a - 1)
-                    hex_j = MyReader.ReadBytes(a)
+                    ReDim hex_j(tail_long - 1)
+                    hex_j = MyReader.ReadBytes(tail_long)
                 Else
                     MyReader.BaseStream.Seek(start + 1048576 * k, SeekOrigin.Begin)
                     ReDim hex_j(1048576 - 1)
