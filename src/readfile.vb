@@ -75,7 +75,7 @@ Module readfile
             If Mid(number, number_len - powr + 1, 1) = "d" Then num = 13
             If Mid(number, number_len - powr + 1, 1) = "e" Then num = 14
             If Mid(number, number_len - powr + 1, 1) = "f" Then num = 15
-            NOC = Val(NOC) + num * 16 ^ (powr - 1)
+            NOC = NOC + num * 16 ^ (powr - 1)
         Next powr
     End Function
     ''' <summary>
