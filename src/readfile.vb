@@ -13,7 +13,6 @@ Module readfile
         Dim MyFileStream As New FileStream(filepath, FileMode.Open, FileAccess.Read)
         Dim MyReader As New BinaryReader(MyFileStream)
         MyReader.BaseStream.Seek(hex_star, SeekOrigin.Begin)
-        ReDim hex_j(hex_end)
         hex_j = MyReader.ReadBytes(hex_end + 1)
         MyReader.Close()
         MyFileStream.Close()
@@ -135,11 +134,9 @@ Module readfile
             If move_long > 0 Then
                 If k = 0 Then
                     MyReader.BaseStream.Seek(start + 1048576 * (last_long - k - 1), SeekOrigin.Begin)
-                    ReDim hex_j(tail_long - 1)
                     hex_j = MyReader.ReadBytes(tail_long)
                 Else
                     MyReader.BaseStream.Seek(start + 1048576 * (last_long - k - 1), SeekOrigin.Begin)
-                    ReDim hex_j(1048576 - 1)
                     hex_j = MyReader.ReadBytes(1048576)
                 End If
                 MyWriter.BaseStream.Seek(start + 1048576 * (last_long - k - 1) + move_long, SeekOrigin.Begin)
@@ -149,11 +146,9 @@ Module readfile
                 ' final chunk.
                 If k = last_long - 1 Then
                     MyReader.BaseStream.Seek(start + 1048576 * k, SeekOrigin.Begin)
-                    ReDim hex_j(tail_long - 1)
                     hex_j = MyReader.ReadBytes(tail_long)
                 Else
                     MyReader.BaseStream.Seek(start + 1048576 * k, SeekOrigin.Begin)
-                    ReDim hex_j(1048576 - 1)
                     hex_j = MyReader.ReadBytes(1048576)
                 End If
                 MyWriter.BaseStream.Seek(start + 1048576 * k + move_long, SeekOrigin.Begin)
